@@ -43,7 +43,12 @@ Class cDongle
         If m_bDllInvalid = True Then Exit Function
 
         ' Normale Dongles öffnen (Hersteller SafeNet)
-        errh = LC_open(&H37393631, 0, errhLst)
+        Try
+            errh = LC_open(&H37393631, 0, errhLst)
+        Catch ex As DllNotFoundException
+            m_bDllInvalid = True
+            Exit Function
+        End Try
         ' Each open runs only if the previous one failed. errhLst then holds the handle used
         ' below. If all three fail, the result stays empty.
         If errh <> 0 Then
@@ -65,7 +70,10 @@ Class cDongle
         ' eindeutige Seriennummer holen und zusammenstellen
 
         errh = LC_get_hardware_info(errhLst, enumHwinfo)
-        If errh <> 0 Then Exit Function
+        If errh <> 0 Then
+            errh = LC_close(errhLst)
+            Exit Function
+        End If
 
         ' Für manche Anwendungen ist es notwendig zu erkennen, ob es sich um einen sicheren SafeNet Dongle
         ' handelt. z.B. Hersteller SafeNet = 0x37393631 (7961).

@@ -70,6 +70,27 @@ Public Class DongleTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DongleWhoseInfoCannotBeReadShowsNothingAndLeavesTheNextDongleReadable()
+        Attach("7961")
+        For poll As Integer = 1 To 20
+            Assert.Equal("", New cDongle().GetSerialNumber())
+        Next
+        Attach("7961ABCDEFGH")
+        Assert.Equal("Ralvibex01ABCDEFGH", New cDongle().GetSerialNumber())
+    End Sub
+
+    <Fact>
+    Public Sub WithoutTheDriverTheWindowKeepsRunning()
+        Dim start As New ProcessStartInfo(GetType(frmMain).Assembly.Location) With {.UseShellExecute = False}
+        start.EnvironmentVariables.Remove("LD_LIBRARY_PATH")
+        Using program As Process = Process.Start(start)
+            Dim exited As Boolean = program.WaitForExit(3000)
+            If Not exited Then program.Kill()
+            Assert.False(exited)
+        End Using
+    End Sub
+
     <Theory>
     <InlineData(ChrW(0) & "ABC", "ABC")>
     <InlineData(ChrW(255) & "ABC", "")>

@@ -3,7 +3,8 @@
  * cannot be had here. Only the three functions that cDongle calls.
  * The attached dongle is the file named by the environment variable LC1_DONGLE: 4 bytes of
  * developer number, most significant first, then the 8 serial bytes. No variable or no such file
- * means no dongle is attached. The file is read at each LC_open.
+ * means no dongle is attached. The file is read at each LC_open. A file with the developer number
+ * but not all 8 serial bytes is a dongle that opens but whose hardware info cannot be read.
  */
 #include <stdio.h>
 #include <stdlib.h>
@@ -20,6 +21,7 @@ typedef struct {
 
 static LC_hardware_info opened[MAX_HANDLES];
 static int in_use[MAX_HANDLES];
+static int readable[MAX_HANDLES];
 
 int LC_open(int vendor, int index, int *handle)
 {
@@ -33,7 +35,7 @@ int LC_open(int vendor, int index, int *handle)
         return 1;
     n = fread(data, 1, sizeof data, f);
     fclose(f);
-    if (n < sizeof data)
+    if (n < 4)
         return 1;
 
     developer = (int)((unsigned)data[0] << 24 | (unsigned)data[1] << 16 | (unsigned)data[2] << 8 | data[3]);
@@ -48,6 +50,7 @@ int LC_open(int vendor, int index, int *handle)
     opened[h].developer_number = developer;
     memcpy(opened[h].serial_number, data + 4, 8);
     in_use[h] = 1;
+    readable[h] = n == sizeof data;
     *handle = h + 1;
     return 0;
 }
@@ -61,6 +64,8 @@ int LC_get_hardware_info(int handle, LC_hardware_info *info)
 {
     if (!valid(handle))
         return 4;
+    if (!readable[handle - 1])
+        return 5;
     *info = opened[handle - 1];
     return 0;
 }
