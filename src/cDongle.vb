@@ -36,7 +36,7 @@ Class cDongle
     ' --------------------------------------------------------------------------------------
 
     Public Function GetSerialNumber() As String
-        Dim enumHwinfo As LC_hardware_info, errhLst As Long, cnt As Long, errh As Long
+        Dim hwInfo As LC_hardware_info, handle As Long, cnt As Long, errh As Long
 
         GetSerialNumber = ""    ' Keine Seriennummer gefunden
 
@@ -44,19 +44,19 @@ Class cDongle
 
         ' Normale Dongles öffnen (Hersteller SafeNet)
         Try
-            errh = LC_open(&H37393631, 0, errhLst)
+            errh = LC_open(&H37393631, 0, handle)
         Catch ex As DllNotFoundException
             m_bDllInvalid = True
             Exit Function
         End Try
-        ' Each open runs only if the previous one failed. errhLst then holds the handle used
-        ' below. If all three fail, the result stays empty.
+        ' Each open runs only if the previous one failed. The handle of the one that succeeds is
+        ' used below. If all three fail, the result stays empty.
         If errh <> 0 Then
             ' Demo-Dongles öffnen (Hersteller SafeNet)
-            errh = LC_open(&H44454D4F, 0, errhLst)
+            errh = LC_open(&H44454D4F, 0, handle)
             If errh <> 0 Then
                 ' Zur Kompatibilitaet den vorhergehenden Aufruf nochmals mit Parameter 0 ausfuehren
-                errh = LC_open(0, 0, errhLst)
+                errh = LC_open(0, 0, handle)
                 If errh <> 0 Then
                     ' falsche Kartennummer, fehlender Treiber,falsch angeschlossen??? oder Dongle veraltet.
                     Exit Function
@@ -65,20 +65,20 @@ Class cDongle
         End If
 
         ' Initialisierung der Hardwareinfo
-        ReDim enumHwinfo.bSerialNumber(7)
+        ReDim hwInfo.bSerialNumber(7)
 
         ' eindeutige Seriennummer holen und zusammenstellen
 
-        errh = LC_get_hardware_info(errhLst, enumHwinfo)
+        errh = LC_get_hardware_info(handle, hwInfo)
         If errh <> 0 Then
-            errh = LC_close(errhLst)
+            errh = LC_close(handle)
             Exit Function
         End If
 
         ' Für manche Anwendungen ist es notwendig zu erkennen, ob es sich um einen sicheren SafeNet Dongle
         ' handelt. z.B. Hersteller SafeNet = 0x37393631 (7961).
 
-        GetSerialNumber = Long2String(enumHwinfo.lDeveloperNumber)
+        GetSerialNumber = Long2String(hwInfo.lDeveloperNumber)
         ' Only these two exact prefixes are replaced. Any other developer number keeps its
         ' converted text.
         Select Case GetSerialNumber
@@ -93,11 +93,11 @@ Class cDongle
         Do
             ' Appends all 8 bytes as characters, zero bytes included, so a read serial always adds
             ' 8 characters.
-            GetSerialNumber = GetSerialNumber + Chr(enumHwinfo.bSerialNumber(cnt))
+            GetSerialNumber = GetSerialNumber + Chr(hwInfo.bSerialNumber(cnt))
             cnt = cnt + 1
         Loop While cnt <= 7
 
-        errh = LC_close(errhLst)
+        errh = LC_close(handle)
     End Function
 
     ''' <summary>
