@@ -13,8 +13,5 @@ Public Class frmMain
             labStatus.Text = "Kein Dongle gefunden!"
             labStatus.ForeColor = Color.Red
         End If
-        Exit Sub
-
-
     End Sub
 End Class
